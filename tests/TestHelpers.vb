@@ -1,6 +1,4 @@
 Module TestHelpers
-    Public ReadOnly Today As Date = Date.Today
-
     ''' <summary>
     ''' A new program folder holding the shipped PSettings.ini, with the given Section, Key, Value triples set in it.
     ''' </summary>
