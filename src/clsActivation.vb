@@ -95,7 +95,6 @@ Partial Public Class clsActivation
 
     Public Function InitializeProductInfo(Optional ByVal ProgLabel As Label = Nothing) As Boolean
         Dim RubbishStr As String = String.Empty
-        Dim strPManual As String
         Try
             'Check if the activation related sections in PSettings.ini has been encrypted by checking if there is a "Rubbish.ini" 
             'in the program's folder.
@@ -139,12 +138,10 @@ Partial Public Class clsActivation
             'Otherwise, set it to Performance Review.
             'The program will tell which application to run. No matter which program is run, the common code will be called and edition name
             'will be passed to the common program.
-            'If the program end up running the Policies Manual, then the edition name will be either either of the Policies Manual
+            'If the program end up running the Policies Manual, then the edition name will be either of the Policies Manual
             'editions.
             'Otherwise, if it is Performance Review, then the edition name will be the Performance Review editions.
-            strPManual = "Policies Manual"
-
-            If InStr(m_MyProdInfo.ProductTitle.ToUpper, strPManual.ToUpper) > 0 Then
+            If InStr(m_MyProdInfo.ProductTitle.ToUpper, "POLICIES MANUAL") > 0 Then
                 If String.Compare(m_CurProdEditionName, "Professional", True) = 0 Then
                     m_CurProdEditionName = "Professional"
                 ElseIf String.Compare(m_CurProdEditionName, "Enterprise", True) = 0 Then
