@@ -590,15 +590,12 @@ Partial Public Class clsActivation
     End Function
 
     Private Function GetProgramRunStats() As String
-        Dim strRunStats As String
-        strRunStats = m_PSettingsINI.M6Month & "/" & m_PSettingsINI.M6Year & "/" & m_PSettingsINI.M6Runs & "_" & _
+        Return m_PSettingsINI.M6Month & "/" & m_PSettingsINI.M6Year & "/" & m_PSettingsINI.M6Runs & "_" & _
                       m_PSettingsINI.M5Month & "/" & m_PSettingsINI.M5Year & "/" & m_PSettingsINI.M5Runs & "_" & _
                       m_PSettingsINI.M4Month & "/" & m_PSettingsINI.M4Year & "/" & m_PSettingsINI.M4Runs & "_" & _
                       m_PSettingsINI.M3Month & "/" & m_PSettingsINI.M3Year & "/" & m_PSettingsINI.M3Runs & "_" & _
                       m_PSettingsINI.M2Month & "/" & m_PSettingsINI.M2Year & "/" & m_PSettingsINI.M2Runs & "_" & _
                       m_PSettingsINI.M1Month & "/" & m_PSettingsINI.M1Year & "/" & m_PSettingsINI.M1Runs
-
-        Return strRunStats
     End Function
 
     Private Function isWebConnectionOK() As Boolean
@@ -608,11 +605,8 @@ Partial Public Class clsActivation
             objWebReq = System.Net.WebRequest.Create("http://www.bradanor.com/")
             objResp = objWebReq.GetResponse
             objResp.Close()
-            objWebReq = Nothing
             Return True
         Catch ex As Exception
-            objResp = Nothing
-            objWebReq = Nothing
             Return False
         End Try
     End Function
