@@ -11,6 +11,7 @@ Public Class clsPSettingsINI
         "NoofRuns RunsUsed WarningPeriod WarningMsg FinalWarningMsg M1Month M1Year M1Runs M2Month M2Year M2Runs M3Month M3Year M3Runs " & _
         "M4Month M4Year M4Runs M5Month M5Year M5Runs M6Month M6Year M6Runs"
     Private Const PassPhrase As String = "SollaRex PSettings Activation"
+    Private Const DateFormat As String = "yyyy-MM-dd"
 
     Public ProgLabel As Label
     Private m_FileName As String
@@ -128,7 +129,7 @@ Public Class clsPSettingsINI
             Return GetDate(ActvSection, "FirstRunDate")
         End Get
         Set(ByVal value As Date)
-            SetValue(ActvSection, "FirstRunDate", If(value = Nothing, "", value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)))
+            SetDate(ActvSection, "FirstRunDate", value)
         End Set
     End Property
 
@@ -137,7 +138,7 @@ Public Class clsPSettingsINI
             Return GetDate(ActvSection, "LastRunDate")
         End Get
         Set(ByVal value As Date)
-            SetValue(ActvSection, "LastRunDate", If(value = Nothing, "", value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)))
+            SetDate(ActvSection, "LastRunDate", value)
         End Set
     End Property
 
@@ -146,7 +147,7 @@ Public Class clsPSettingsINI
             Return GetDate(ActvSection, "SubsExpDate")
         End Get
         Set(ByVal value As Date)
-            SetValue(ActvSection, "SubsExpDate", If(value = Nothing, "", value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)))
+            SetDate(ActvSection, "SubsExpDate", value)
         End Set
     End Property
 
@@ -455,12 +456,16 @@ Public Class clsPSettingsINI
         INIAcc.INIWrite(m_FileName, Section, Key, If(Value, ""))
     End Sub
 
-    'An empty date reads as Nothing.
+    'An empty date reads as Nothing, and Nothing is written as an empty date.
     Private Function GetDate(ByVal Section As String, ByVal Key As String) As Date
         Dim Value As String = GetValue(Section, Key)
         If Value = "" Then Return Nothing
-        Return Date.ParseExact(Value, "yyyy-MM-dd", CultureInfo.InvariantCulture)
+        Return Date.ParseExact(Value, DateFormat, CultureInfo.InvariantCulture)
     End Function
+
+    Private Sub SetDate(ByVal Section As String, ByVal Key As String, ByVal Value As Date)
+        SetValue(Section, Key, If(Value = Nothing, "", Value.ToString(DateFormat, CultureInfo.InvariantCulture)))
+    End Sub
 
     Private Sub ShowProgress(ByVal Text As String)
         If ProgLabel IsNot Nothing Then
